@@ -22,6 +22,12 @@ Public Class FormMain
         chkOverwrite.Checked = My.Settings.OverWrite
         txtFolder.Text = AppSettings.SavePath
         Me.PanelMain.Size = New Size(394, 338)
+        'Mono 改变 PictureBox 的边框时会重建其窗口，单击随之丢失，故在 Mono 下不用边框效果
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            RemoveHandler SetFolder.MouseDown, AddressOf SetFolder_MouseDown
+            RemoveHandler SetFolder.MouseEnter, AddressOf SetFolder_MouseEnter
+            RemoveHandler SetFolder.MouseLeave, AddressOf SetFolder_MouseLeave
+        End If
         If My.Computer.Info.OSVersion.StartsWith("6") OrElse My.Computer.Info.OSVersion.StartsWith("7") Then
 
         Else
