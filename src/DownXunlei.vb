@@ -176,6 +176,7 @@ Public Class DownXunlei
         PictureAddress.Clear()
         PictureSavePath.Clear()
         Tip("当前任务下载完毕")
+        m_MyForm.Invoke(m_DoneDelegate, New Object() {Nothing})
     End Sub
 
     Private Sub DownloadByChapter(ByVal url As Object)
@@ -201,7 +202,7 @@ Public Class DownXunlei
         PictureAddress.Clear()
         PictureSavePath.Clear()
         Tip("当前任务下载完毕")
-        m_MyForm.Invoke(m_DoneDelegate, Nothing)
+        m_MyForm.Invoke(m_DoneDelegate, New Object() {Nothing})
     End Sub
 
     ''' <summary>

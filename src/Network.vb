@@ -21,6 +21,7 @@ Public Class Network
             Dim wrsp As HttpWebResponse = wrqt.GetResponse
             Dim sr As New StreamReader(wrsp.GetResponseStream, Encode)
             HTML = sr.ReadToEnd
+            wrsp.Close()
             Return HTML
         Catch ex As Exception
             Return ""

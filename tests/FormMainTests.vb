@@ -1,38 +1,82 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The main window as the program makes it: My.Forms.FormMain, shown so that FormMain_Load runs.
+''' The main window as the program makes it: My.Forms.FormMain, shown so that FormMain_Load runs,
+''' with the site stand-in answering its web requests.
 ''' </summary>
 Public Class FormMainTests
     Implements IDisposable
 
     Private ReadOnly form As FormMain
+    Private watch As Timer
 
     Public Sub New()
+        TestSite.UseProxy(TestSite.Port)
         form = My.Forms.FormMain
         form.Show()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        If watch IsNot Nothing Then watch.Dispose()
         form.Close()
     End Sub
 
     ''' <summary>
-    ''' Runs check on the next modal form that opens, then closes that form.
+    ''' Runs check on the next modal form that opens, then closes that form unless check did.
     ''' </summary>
     Private Sub WhenDialogOpens(ByVal check As Action(Of Form))
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      For Each open As Form In Application.OpenForms
-                          If open.Modal Then
-                              RemoveHandler Application.Idle, handler
-                              check(open)
-                              open.Close()
-                              Exit Sub
-                          End If
-                      Next
-                  End Sub
-        AddHandler Application.Idle, handler
+        watch = New Timer With {.Interval = 50}
+        AddHandler watch.Tick, Sub(sender, e)
+                                   For Each open As Form In Application.OpenForms
+                                       If open.Modal Then
+                                           watch.Stop()
+                                           check(open)
+                                           If open.DialogResult = DialogResult.None Then open.Close()
+                                           Exit Sub
+                                       End If
+                                   Next
+                               End Sub
+        watch.Start()
+    End Sub
+
+    Private Sub WaitUntil(ByVal condition As Func(Of Boolean))
+        Dim deadline As Date = Now.AddSeconds(30)
+        Do Until condition()
+            Assert.True(Now < deadline, "timed out")
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Starts a download from the window into folder (a new one when none is given) and returns it.
+    ''' </summary>
+    Private Function StartDownload(ByVal url As String, ByVal overwrite As Boolean, Optional ByVal folder As String = Nothing) As String
+        If folder Is Nothing Then folder = IO.Path.Combine(TestSite.Root, IO.Path.GetRandomFileName())
+        form.txtURL.Text = url
+        form.txtFolder.Text = folder
+        form.chkOverwrite.Checked = overwrite
+        form.btnStart.PerformClick()
+        Return folder
+    End Function
+
+    ''' <summary>
+    ''' Waits for the "下载完成!" message and the "下载完成" button, whose click returns to the main panel.
+    ''' </summary>
+    Private Sub WaitForDone()
+        Dim caption As String = ""
+        WhenDialogOpens(Sub(dialog) caption = dialog.Text)
+        WaitUntil(Function() form.btnCancel.Text = "下载完成")
+        Assert.Equal("任务完成", caption)
+        form.btnCancel.PerformClick()
+        Assert.Equal("取消下载", form.btnCancel.Text)
+        Assert.True(form.PanelMain.Height > 300)
+    End Sub
+
+    Private Sub AssertPicture(ByVal folder As String, ByVal chapter As Integer, ByVal number As Integer)
+        Dim saved As String = String.Format("{0}/示例漫画/第{1}话/{2:00000}.JPG", folder, chapter, number)
+        Dim served As String = TestSite.Served(String.Format("{0}1001/{1}/{2}.jpg", DownXunlei.PicAddress, chapter, number))
+        Assert.Equal(IO.File.ReadAllBytes(served), IO.File.ReadAllBytes(saved))
     End Sub
 
     <Fact>
@@ -82,5 +126,56 @@ Public Class FormMainTests
         WhenDialogOpens(Sub(dialog) shown = CType(dialog, FormAbout).lblTitle.Text & " " & CType(dialog, FormAbout).lblVersion.Text)
         form.tsbAbout.PerformClick()
         Assert.Equal(form.Text & " 版本 81216", shown)
+    End Sub
+
+    <Fact>
+    Public Sub ChapterDownloadSavesEveryPicture()
+        Dim folder As String = StartDownload(DownXunlei.ChapterAddress & "1001/1.html", False)
+        WaitForDone()
+        AssertPicture(folder, 1, 1)
+        AssertPicture(folder, 1, 2)
+    End Sub
+
+    <Fact>
+    Public Sub BookDownloadSavesEveryChapter()
+        Dim folder As String = StartDownload(DownXunlei.BookAddress & "1001.html", False)
+        WaitForDone()
+        For Each picture As Integer() In {({1, 1}), ({1, 2}), ({2, 1}), ({2, 2}), ({2, 3})}
+            AssertPicture(folder, picture(0), picture(1))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ExistingPictureIsKeptUnlessOverwriteIsOn()
+        Dim folder As String = IO.Path.Combine(TestSite.Root, IO.Path.GetRandomFileName())
+        Dim existing As String = folder & "/示例漫画/第1话/00001.JPG"
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(existing))
+        IO.File.WriteAllText(existing, "old")
+        StartDownload(DownXunlei.ChapterAddress & "1001/1.html", False, folder)
+        WaitForDone()
+        Assert.Equal("old", IO.File.ReadAllText(existing))
+        AssertPicture(folder, 1, 2)
+        StartDownload(DownXunlei.ChapterAddress & "1001/1.html", True, folder)
+        WaitForDone()
+        AssertPicture(folder, 1, 1)
+    End Sub
+
+    <Fact>
+    Public Sub CancelStopsARunningDownload()
+        '一个接受连接却从不回答的代理，使下载停在取得网页源代码处
+        Dim silent As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        silent.Start()
+        TestSite.UseProxy(CType(silent.LocalEndpoint, Net.IPEndPoint).Port)
+        Dim folder As String = StartDownload(DownXunlei.BookAddress & "1001.html", False)
+        WaitUntil(Function() form.lblStatus.Text = "正在取得网页源代码")
+        Dim down As Object = GetType(FormMain).GetField("down", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
+        Dim worker As Threading.Thread = GetType(DownXunlei).GetField("t", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(down)
+        WhenDialogOpens(Sub(dialog) dialog.DialogResult = DialogResult.Yes)
+        form.btnCancel.PerformClick()
+        Assert.True(worker.Join(10000))
+        Assert.Equal("正在下载,请稍候...", form.lblStatus.Text)
+        Assert.True(form.PanelMain.Height > 300)
+        Assert.False(IO.Directory.Exists(folder))
+        silent.Stop()
     End Sub
 End Class
