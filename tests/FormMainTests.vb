@@ -8,35 +8,40 @@ Public Class FormMainTests
     Implements IDisposable
 
     Private ReadOnly form As FormMain
-    Private watch As Timer
+    Private Const FolderDialog As String = "Browse For Folder" 'Mono 的 FolderBrowserDialog 窗口标题
+    Private ReadOnly dialogs As New Dictionary(Of String, Action(Of Form))
+    Private WithEvents watch As New Timer With {.Interval = 50}
 
     Public Sub New()
         TestSite.UseProxy(TestSite.Port)
         form = My.Forms.FormMain
         form.Show()
+        watch.Start()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If watch IsNot Nothing Then watch.Dispose()
+        watch.Dispose()
         form.Close()
     End Sub
 
     ''' <summary>
-    ''' Runs check on the next modal form that opens, then closes that form unless check did.
+    ''' Runs check on the modal form titled caption when it opens, then closes that form unless
+    ''' check did.
     ''' </summary>
-    Private Sub WhenDialogOpens(ByVal check As Action(Of Form))
-        watch = New Timer With {.Interval = 50}
-        AddHandler watch.Tick, Sub(sender, e)
-                                   For Each open As Form In Application.OpenForms
-                                       If open.Modal Then
-                                           watch.Stop()
-                                           check(open)
-                                           If open.DialogResult = DialogResult.None Then open.Close()
-                                           Exit Sub
-                                       End If
-                                   Next
-                               End Sub
-        watch.Start()
+    Private Sub WhenDialogOpens(ByVal caption As String, Optional ByVal check As Action(Of Form) = Nothing)
+        dialogs(caption) = check
+    End Sub
+
+    Private Sub watch_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles watch.Tick
+        For Each open As Form In Application.OpenForms
+            If open.Modal AndAlso dialogs.ContainsKey(open.Text) Then
+                Dim check As Action(Of Form) = dialogs(open.Text)
+                dialogs.Remove(open.Text)
+                If check IsNot Nothing Then check(open)
+                If open.DialogResult = DialogResult.None Then open.Close()
+                Exit Sub
+            End If
+        Next
     End Sub
 
     Private Sub WaitUntil(ByVal condition As Func(Of Boolean))
@@ -64,10 +69,8 @@ Public Class FormMainTests
     ''' Waits for the "下载完成!" message and the "下载完成" button, whose click returns to the main panel.
     ''' </summary>
     Private Sub WaitForDone()
-        Dim caption As String = ""
-        WhenDialogOpens(Sub(dialog) caption = dialog.Text)
+        WhenDialogOpens("任务完成")
         WaitUntil(Function() form.btnCancel.Text = "下载完成")
-        Assert.Equal("任务完成", caption)
         form.btnCancel.PerformClick()
         Assert.Equal("取消下载", form.btnCancel.Text)
         Assert.True(form.PanelMain.Height > 300)
@@ -78,6 +81,10 @@ Public Class FormMainTests
         Dim served As String = TestSite.Served(String.Format("{0}1001/{1}/{2}.jpg", DownXunlei.PicAddress, chapter, number))
         Assert.Equal(IO.File.ReadAllBytes(served), IO.File.ReadAllBytes(saved))
     End Sub
+
+    Private Function PrivateField(ByVal owner As Object, ByVal name As String) As Object
+        Return owner.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(owner)
+    End Function
 
     <Fact>
     Public Sub StartShowsTheSavedFolderAndOverwriteChoice()
@@ -106,7 +113,7 @@ Public Class FormMainTests
     <Fact>
     Public Sub ChosenFolderIsSavedWithATrailingBackslash()
         Dim chosen As String = IO.Path.Combine(IO.Path.GetTempPath(), "chosen")
-        WhenDialogOpens(Sub(dialog) form.fbrwSet.SelectedPath = chosen)
+        WhenDialogOpens(FolderDialog, Sub(dialog) form.fbrwSet.SelectedPath = chosen)
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.SetFolder, {EventArgs.Empty})
         Assert.Equal(chosen & "\", My.Settings.SavePath)
         Assert.Equal(chosen & "\", form.txtFolder.Text)
@@ -123,7 +130,7 @@ Public Class FormMainTests
     <Fact>
     Public Sub AboutBoxShowsTitleAndVersion()
         Dim shown As String = ""
-        WhenDialogOpens(Sub(dialog) shown = CType(dialog, FormAbout).lblTitle.Text & " " & CType(dialog, FormAbout).lblVersion.Text)
+        WhenDialogOpens("关于", Sub(dialog) shown = CType(dialog, FormAbout).lblTitle.Text & " " & CType(dialog, FormAbout).lblVersion.Text)
         form.tsbAbout.PerformClick()
         Assert.Equal(form.Text & " 版本 81216", shown)
     End Sub
@@ -168,14 +175,65 @@ Public Class FormMainTests
         TestSite.UseProxy(CType(silent.LocalEndpoint, Net.IPEndPoint).Port)
         Dim folder As String = StartDownload(DownXunlei.BookAddress & "1001.html", False)
         WaitUntil(Function() form.lblStatus.Text = "正在取得网页源代码")
-        Dim down As Object = GetType(FormMain).GetField("down", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
-        Dim worker As Threading.Thread = GetType(DownXunlei).GetField("t", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(down)
-        WhenDialogOpens(Sub(dialog) dialog.DialogResult = DialogResult.Yes)
+        Dim worker As Threading.Thread = PrivateField(PrivateField(form, "down"), "t")
+        WhenDialogOpens("取消下载", Sub(dialog) dialog.DialogResult = DialogResult.Yes)
         form.btnCancel.PerformClick()
         Assert.True(worker.Join(10000))
         Assert.Equal("正在下载,请稍候...", form.lblStatus.Text)
         Assert.True(form.PanelMain.Height > 300)
         Assert.False(IO.Directory.Exists(folder))
         silent.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub TrayDoubleClickShowsTheWindowAndClosingSavesTheSettings()
+        form.Hide() 'FormMain_Resize 在下载中最小化时这样做；此处的 Xvfb 没有窗口管理器，无法最小化
+        GetType(NotifyIcon).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.TrayIcon, {New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)})
+        Assert.True(form.Visible)
+        Dim flipped As Boolean = Not My.Settings.OverWrite
+        My.Settings.OverWrite = flipped
+        form.Close()
+        My.Settings.Reload()
+        Assert.Equal(flipped, My.Settings.OverWrite)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateCheckSaysNewVersionNoUpdateOrError()
+        Dim notice As String = TestSite.Served("http://update.example/notice1")
+        Dim newer() As Byte = IO.File.ReadAllBytes(notice)
+        Dim gb2312 As Text.Encoding = Text.Encoding.GetEncoding("GB2312")
+        Try
+            WaitUntil(Function() Not form.bgwCheckUpdate.IsBusy)
+            Assert.Equal("软件已有最新版更新,请按下此按钮更新→", form.lblUpdate.Text)
+            IO.File.WriteAllBytes(notice, gb2312.GetBytes(gb2312.GetString(newer).Replace("81217", "81216")))
+            form.bgwCheckUpdate.RunWorkerAsync()
+            WaitUntil(Function() Not form.bgwCheckUpdate.IsBusy)
+            Assert.Equal("当前软件版本暂无可用更新→", form.lblUpdate.Text)
+            IO.File.Delete(notice)
+            form.bgwCheckUpdate.RunWorkerAsync()
+            WaitUntil(Function() Not form.bgwCheckUpdate.IsBusy)
+            Assert.Equal("查询更新时出现错误,请检查您的网络设置→", form.lblUpdate.Text)
+            '出错之后，按钮重新检查更新
+            IO.File.WriteAllBytes(notice, newer)
+            WhenDialogOpens("软件更新")
+            form.tsbCheckUpdate.PerformClick()
+            WaitUntil(Function() Not form.bgwCheckUpdate.IsBusy)
+            Assert.Equal("软件已有最新版更新,请按下此按钮更新→", form.lblUpdate.Text)
+        Finally
+            IO.File.WriteAllBytes(notice, newer)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UpdateDownloadSavesTheAnnouncedFile()
+        Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(TestSite.Root, IO.Path.GetRandomFileName())).FullName
+        WaitUntil(Function() Not form.bgwCheckUpdate.IsBusy)
+        WhenDialogOpens("发现新版本", Sub(dialog) dialog.DialogResult = DialogResult.Yes)
+        WhenDialogOpens(FolderDialog, Sub(dialog) CType(PrivateField(dialog, "owner"), FolderBrowserDialog).SelectedPath = folder)
+        WhenDialogOpens("下载完成！")
+        form.tsbCheckUpdate.PerformClick()
+        Assert.Empty(dialogs)
+        Dim saved() As String = IO.Directory.GetFiles(folder, "*81217.exe")
+        Assert.Equal(IO.File.ReadAllBytes(TestSite.Served("http://update.example/download/81217.exe")), IO.File.ReadAllBytes(saved.Single()))
     End Sub
 End Class
