@@ -1,6 +1,5 @@
 Public Class FormAbout
     Private Sub FormAbout_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.Icon = My.Resources.Ico
         lblTitle.Text = My.Forms.FormMain.Text
         lblVersion.Text = "版本 " & AppSettings.currentVersion.ToString
     End Sub

@@ -86,6 +86,19 @@ Public Class FormMainTests
         Return owner.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(owner)
     End Function
 
+    ''' <summary>
+    ''' Raises an event of control the way a user's click does, through its non-public On… method.
+    ''' </summary>
+    Private Sub Raise(ByVal control As Object, ByVal method As String, ByVal e As EventArgs)
+        control.GetType().GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {e})
+    End Sub
+
+    Private Function CheckForUpdate() As String
+        form.bgwCheckUpdate.RunWorkerAsync()
+        WaitUntil(Function() Not form.bgwCheckUpdate.IsBusy)
+        Return form.lblUpdate.Text
+    End Function
+
     <Fact>
     Public Sub StartShowsTheSavedFolderAndOverwriteChoice()
         Assert.Equal(My.Settings.SavePath, form.txtFolder.Text)
@@ -114,7 +127,7 @@ Public Class FormMainTests
     Public Sub ChosenFolderIsSavedWithATrailingBackslash()
         Dim chosen As String = IO.Path.Combine(IO.Path.GetTempPath(), "chosen")
         WhenDialogOpens(FolderDialog, Sub(dialog) form.fbrwSet.SelectedPath = chosen)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.SetFolder, {EventArgs.Empty})
+        Raise(form.SetFolder, "OnClick", EventArgs.Empty)
         Assert.Equal(chosen & "\", My.Settings.SavePath)
         Assert.Equal(chosen & "\", form.txtFolder.Text)
     End Sub
@@ -188,7 +201,7 @@ Public Class FormMainTests
     <Fact>
     Public Sub TrayDoubleClickShowsTheWindowAndClosingSavesTheSettings()
         form.Hide() 'FormMain_Resize 在下载中最小化时这样做；此处的 Xvfb 没有窗口管理器，无法最小化
-        GetType(NotifyIcon).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.TrayIcon, {New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)})
+        Raise(form.TrayIcon, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
         Assert.True(form.Visible)
         Dim flipped As Boolean = Not My.Settings.OverWrite
         My.Settings.OverWrite = flipped
@@ -206,13 +219,9 @@ Public Class FormMainTests
             WaitUntil(Function() Not form.bgwCheckUpdate.IsBusy)
             Assert.Equal("软件已有最新版更新,请按下此按钮更新→", form.lblUpdate.Text)
             IO.File.WriteAllBytes(notice, gb2312.GetBytes(gb2312.GetString(newer).Replace("81217", "81216")))
-            form.bgwCheckUpdate.RunWorkerAsync()
-            WaitUntil(Function() Not form.bgwCheckUpdate.IsBusy)
-            Assert.Equal("当前软件版本暂无可用更新→", form.lblUpdate.Text)
+            Assert.Equal("当前软件版本暂无可用更新→", CheckForUpdate())
             IO.File.Delete(notice)
-            form.bgwCheckUpdate.RunWorkerAsync()
-            WaitUntil(Function() Not form.bgwCheckUpdate.IsBusy)
-            Assert.Equal("查询更新时出现错误,请检查您的网络设置→", form.lblUpdate.Text)
+            Assert.Equal("查询更新时出现错误,请检查您的网络设置→", CheckForUpdate())
             '出错之后，按钮重新检查更新
             IO.File.WriteAllBytes(notice, newer)
             WhenDialogOpens("软件更新")

@@ -32,7 +32,7 @@ Friend Module TestSite
         WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", proxyPort)
     End Sub
 
-    Friend Function FreePort() As Integer
+    Private Function FreePort() As Integer
         Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
         probe.Start()
         FreePort = CType(probe.LocalEndpoint, IPEndPoint).Port
