@@ -1,8 +1,8 @@
 Imports System.Net
 
 ''' <summary>
-''' The site stand-in (stubs/SiteStub) serving a temporary copy of stubs/site; every web request of
-''' the program goes through it, as http_proxy makes it at a start.
+''' The site stand-in (stubs/SiteStub) serving a temporary copy of stubs/site; UseProxy sends every
+''' web request of the program through it, as http_proxy does at a start.
 ''' </summary>
 Friend Module TestSite
     Friend ReadOnly Port As Integer = FreePort()
@@ -24,7 +24,6 @@ Friend Module TestSite
                 Threading.Thread.Sleep(50)
             End Try
         Loop
-        UseProxy(Port)
         Return folder
     End Function
 
