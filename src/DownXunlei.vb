@@ -64,15 +64,16 @@ Public Class DownXunlei
         Dim iStart, iEnd As Integer
         iStart = HTMLCode.IndexOf("var images_arr = new Array();") + 33
         iEnd = HTMLCode.IndexOf("var page = 1;")
-        If iStart = 33 Or iEnd = 0 Then
+        If iStart = 32 Or iEnd = -1 Then
             MsgBox("未找到图片源地址！请检查您的网页地址是否填入正确。", MsgBoxStyle.Critical, "出现错误")
             Return Nothing
         End If
         HTMLCode = HTMLCode.Substring(iStart, iEnd - iStart - 4)
         ' Each removed vbCrLf shortens the text by 2, so LineCount is twice the number of line
-        ' breaks. The loop strips index markers "[1]" up to that bound.
+        ' breaks. The loop strips index markers "[1]" up to LineCount + 1, which covers every entry
+        ' even when there is only one.
         Dim LineCount As Integer = HTMLCode.Length - HTMLCode.Replace(vbCrLf, "").Length
-        For i As Integer = 1 To LineCount
+        For i As Integer = 1 To LineCount + 1
             HTMLCode = HTMLCode.Replace("[" & i.ToString & "]", "")
         Next
         HTMLCode = HTMLCode.Replace(ControlChars.Tab & "images_arr = '", "")
@@ -92,7 +93,7 @@ Public Class DownXunlei
         Dim UrlCode As String = String.Copy(ThisUrlCode)
         Dim ListStart As Integer = UrlCode.IndexOf("<ul class=""cartoon_txt_list clearfix"">") + 39
         Dim ListEnd As Integer = UrlCode.IndexOf(ControlChars.Tab & ControlChars.Tab & ControlChars.Tab & ControlChars.Tab & ControlChars.Tab & "</ul>")
-        If ListStart = 38 Or ListEnd = 0 Then
+        If ListStart = 38 Or ListEnd = -1 Then
             MsgBox("未找到漫画列表地址！请检查您的网页地址是否填入正确。", MsgBoxStyle.Critical, "出现错误")
             Return Nothing
         End If
@@ -148,8 +149,13 @@ Public Class DownXunlei
     Private Sub DownloadByBook(ByVal url As Object)
         Tip("正在取得网页源代码")
         Dim CurrentUrlCode As String = Network.GetCode(url, HTMLEncode)
+        If CurrentUrlCode.Length = 0 Then
+            MsgBox("未能取得网页源代码！请检查您的网页地址是否填入正确。", MsgBoxStyle.Critical, "出现错误")
+            Exit Sub
+        End If
         Dim Title As String = ToFolderName(GetTitle(CurrentUrlCode))
         Dim Chapters() As String = GetChaptersURL(CurrentUrlCode)
+        If Chapters Is Nothing Then Exit Sub
         Tip("正在建立任务列表,请稍候")
         If My.Computer.FileSystem.DirectoryExists(m_Savepath & Title & "\") = False Then
             My.Computer.FileSystem.CreateDirectory(m_Savepath & Title & "\")
@@ -159,9 +165,14 @@ Public Class DownXunlei
         ' Even entries are chapter URLs; odd entries are the link texts, which are skipped.
         For index As Integer = 0 To Chapters.Length - 1 Step 2
             Dim ChapterUrlCode As String = Network.GetCode(Chapters(index), HTMLEncode)
+            If ChapterUrlCode.Length = 0 Then
+                MsgBox("未能取得网页源代码！请检查您的网页地址是否填入正确。", MsgBoxStyle.Critical, "出现错误")
+                Exit Sub
+            End If
             ChapterTitle = ToFolderName(GetTitles(GetTitle(ChapterUrlCode))(1))
             My.Application.DoEvents()
             Dim Pictures() As String = GetPicturesURL(ChapterUrlCode)
+            If Pictures Is Nothing Then Exit Sub
             For i As Integer = 1 To Pictures.Length
                 PictureAddress.Add(Pictures(i - 1))
                 ' Numbering restarts per chapter: the first image is saved as "00001.JPG".
@@ -182,6 +193,10 @@ Public Class DownXunlei
     Private Sub DownloadByChapter(ByVal url As Object)
         Tip("正在取得网页源代码")
         Dim CurrentUrlCode As String = Network.GetCode(url, HTMLEncode)
+        If CurrentUrlCode.Length = 0 Then
+            MsgBox("未能取得网页源代码！请检查您的网页地址是否填入正确。", MsgBoxStyle.Critical, "出现错误")
+            Exit Sub
+        End If
         Dim Titles() As String = GetTitles(GetTitle(CurrentUrlCode))
         Titles(0) = ToFolderName(Titles(0))
         Titles(1) = ToFolderName(Titles(1))
@@ -193,6 +208,7 @@ Public Class DownXunlei
             My.Computer.FileSystem.CreateDirectory(m_Savepath & Titles(0) & "\" & Titles(1) & "\")
         End If
         Dim Pictures() As String = GetPicturesURL(CurrentUrlCode)
+        If Pictures Is Nothing Then Exit Sub
         For i As Integer = 1 To Pictures.Length
             PictureAddress.Add(Pictures(i - 1))
             PictureSavePath.Add(m_Savepath & Titles(0) & "\" & Titles(1) & "\" & Format(i, "00000") & ".JPG")
@@ -206,7 +222,8 @@ Public Class DownXunlei
     End Sub
 
     ''' <summary>
-    ''' Progress is index / count with count = total - 1. With 5 pictures it reports 0, 0.25, … 1.0.
+    ''' Progress is (index + 1) / (count + 1), the share of pictures done. With 5 pictures it reports
+    ''' 0.2, 0.4, … 1.0; with one, 1.0.
     ''' </summary>
     Private Sub DownAndSave()
         Dim count As Integer = PictureAddress.Count - 1
@@ -214,10 +231,16 @@ Public Class DownXunlei
             ' Existing files are skipped unless overwrite was requested.
             If File.Exists(PictureSavePath(index)) = False Or m_Overwrite = True Then
                 ' No credentials, no progress dialog, and a 100000 ms timeout; an existing file is
-                ' replaced.
-                My.Computer.Network.DownloadFile(PictureAddress(index), PictureSavePath(index), "", "", False, 100000, True)
+                ' replaced. A picture that fails is reported and its empty file removed, so a later run
+                ' fetches it again; the rest are still downloaded.
+                Try
+                    My.Computer.Network.DownloadFile(PictureAddress(index), PictureSavePath(index), "", "", False, 100000, True)
+                Catch ex As Net.WebException
+                    MsgBox("下载图片失败！" & PictureAddress(index), MsgBoxStyle.Critical, "出现错误")
+                    File.Delete(PictureSavePath(index))
+                End Try
             End If
-            m_MyForm.Invoke(m_ReportProgressNumberDelegate, index / count)
+            m_MyForm.Invoke(m_ReportProgressNumberDelegate, (index + 1) / (count + 1))
         Next
     End Sub
 

@@ -119,6 +119,7 @@ Public Class FormMain
     End Sub
 
     Private Sub bgwCheckUpdate_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgwCheckUpdate.RunWorkerCompleted
+        If e.Error IsNot Nothing Then updateState = -1
         If updateState = 1 Then
             lblUpdate.Text = "软件已有最新版更新,请按下此按钮更新→"
         ElseIf updateState = 0 Then
@@ -129,11 +130,13 @@ Public Class FormMain
     End Sub
 
     Private Sub tsbCheckUpdate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbCheckUpdate.Click
-        If updateState = 1 Then
+        If bgwCheckUpdate.IsBusy Then
+            MsgBox("正在检查版本更新，请稍等几秒种后再次检查更新", MsgBoxStyle.Information, "软件更新")
+        ElseIf updateState = 1 Then
             Dim UpdatePath As String
             Dim foldbrUpdate As FolderBrowserDialog
             If MsgBox("当前版本为:" & CLng(81216).ToString() & vbCrLf & "有新版本" & AppSettings.newVersion.ToString & "可供升级，是否升级？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "发现新版本") = MsgBoxResult.Yes Then
-                UpdatePath = "C:\迅雷漫画下载工具" & AppSettings.newVersion.ToString & ".exe"
+                UpdatePath = "C:\"
                 foldbrUpdate = New FolderBrowserDialog
                 foldbrUpdate.Description = "请选择要下载到的文件夹"
                 foldbrUpdate.RootFolder = Environment.SpecialFolder.MyComputer

@@ -18,10 +18,11 @@ Public Class Network
         Dim HTML As String = ""
         Try
             Dim wrqt As HttpWebRequest = WebRequest.Create(URL)
-            Dim wrsp As HttpWebResponse = wrqt.GetResponse
-            Dim sr As New StreamReader(wrsp.GetResponseStream, Encode)
-            HTML = sr.ReadToEnd
-            wrsp.Close()
+            Using wrsp As HttpWebResponse = wrqt.GetResponse
+                Using sr As New StreamReader(wrsp.GetResponseStream, Encode)
+                    HTML = sr.ReadToEnd
+                End Using
+            End Using
             Return HTML
         Catch ex As Exception
             Return ""

@@ -166,6 +166,32 @@ Public Class FormMainTests
     End Sub
 
     <Fact>
+    Public Sub PageWithoutItsPartsOrAMissingPictureIsReportedAndTheProgramGoesOn()
+        Dim chapter As String = TestSite.Served(DownXunlei.ChapterAddress & "1001/1.html")
+        Dim book As String = TestSite.Served(DownXunlei.BookAddress & "1001.html")
+        IO.File.WriteAllText(chapter.Replace("1.html", "3.html"), IO.File.ReadAllText(chapter).Replace("images_arr", "x").Replace("var page", "x"))
+        IO.File.WriteAllText(book.Replace("1001.html", "1002.html"), IO.File.ReadAllText(book).Replace("</ul>", ""))
+        '没有图片数组的章节页、没有列表结尾的整本页、不存在的页：报错后取消，回到主面板
+        For Each url As String In {DownXunlei.ChapterAddress & "1001/3.html", DownXunlei.BookAddress & "1002.html", DownXunlei.ChapterAddress & "1001/9.html"}
+            WhenDialogOpens("出现错误")
+            StartDownload(url, False)
+            Dim worker As Threading.Thread = PrivateField(PrivateField(form, "down"), "t")
+            WaitUntil(Function() Not worker.IsAlive)
+            Assert.Empty(dialogs)
+            WhenDialogOpens("取消下载", Sub(dialog) dialog.DialogResult = DialogResult.Yes)
+            form.btnCancel.PerformClick()
+            Assert.True(form.PanelMain.Height > 300)
+        Next
+        '缺一张图片：报错，其余照常下载，不留空文件
+        IO.File.WriteAllText(chapter.Replace("1.html", "5.html"), IO.File.ReadAllText(chapter).Replace("1001/1/1.jpg", "1001/1/missing.jpg"))
+        WhenDialogOpens("出现错误")
+        Dim folder As String = StartDownload(DownXunlei.ChapterAddress & "1001/5.html", False)
+        WaitForDone()
+        Assert.False(IO.File.Exists(folder & "/示例漫画/第1话/00001.JPG"))
+        AssertPicture(folder, 1, 2)
+    End Sub
+
+    <Fact>
     Public Sub ExistingPictureIsKeptUnlessOverwriteIsOn()
         Dim folder As String = IO.Path.Combine(TestSite.Root, IO.Path.GetRandomFileName())
         Dim existing As String = folder & "/示例漫画/第1话/00001.JPG"
@@ -220,8 +246,21 @@ Public Class FormMainTests
             Assert.Equal("软件已有最新版更新,请按下此按钮更新→", form.lblUpdate.Text)
             IO.File.WriteAllBytes(notice, gb2312.GetBytes(gb2312.GetString(newer).Replace("81217", "81216")))
             Assert.Equal("当前软件版本暂无可用更新→", CheckForUpdate())
+            IO.File.WriteAllBytes(notice, gb2312.GetBytes(gb2312.GetString(newer).Replace("81217", "8121x")))
+            Assert.Equal("查询更新时出现错误,请检查您的网络设置→", CheckForUpdate())
             IO.File.Delete(notice)
             Assert.Equal("查询更新时出现错误,请检查您的网络设置→", CheckForUpdate())
+            '检查尚未结束时按下按钮：请用户稍候，不另起检查
+            Dim silent As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            silent.Start()
+            TestSite.UseProxy(CType(silent.LocalEndpoint, Net.IPEndPoint).Port)
+            form.bgwCheckUpdate.RunWorkerAsync()
+            WhenDialogOpens("软件更新")
+            form.tsbCheckUpdate.PerformClick()
+            Assert.Empty(dialogs)
+            TestSite.UseProxy(TestSite.Port)
+            silent.Stop()
+            WaitUntil(Function() Not form.bgwCheckUpdate.IsBusy)
             '出错之后，按钮重新检查更新
             IO.File.WriteAllBytes(notice, newer)
             WhenDialogOpens("软件更新")
@@ -244,5 +283,16 @@ Public Class FormMainTests
         Assert.Empty(dialogs)
         Dim saved() As String = IO.Directory.GetFiles(folder, "*81217.exe")
         Assert.Equal(IO.File.ReadAllBytes(TestSite.Served("http://update.example/download/81217.exe")), IO.File.ReadAllBytes(saved.Single()))
+        '不选文件夹时下载到 C:\，Mono 把它当作当前目录下名为 C: 的文件夹
+        Dim drive As String = IO.Directory.CreateDirectory("C:").FullName
+        Try
+            WhenDialogOpens("发现新版本", Sub(dialog) dialog.DialogResult = DialogResult.Yes)
+            WhenDialogOpens(FolderDialog)
+            WhenDialogOpens("下载完成！")
+            form.tsbCheckUpdate.PerformClick()
+            Assert.True(IO.File.Exists(drive & "/迅雷漫画下载工具81217.exe"))
+        Finally
+            IO.Directory.Delete(drive, True)
+        End Try
     End Sub
 End Class
