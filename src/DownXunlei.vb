@@ -60,6 +60,18 @@ Public Class DownXunlei
         Return Title.Split(New String() {" - "}, StringSplitOptions.None)
     End Function
 
+    ''' <summary>
+    ''' Network.GetCode answers "" for a page it can't fetch. This reports it, as the parsers report a
+    ''' page without its parts, and the caller then ends the job.
+    ''' </summary>
+    Private Function PageFetched(ByVal HTMLCode As String) As Boolean
+        If HTMLCode.Length = 0 Then
+            MsgBox("未能取得网页源代码！请检查您的网页地址是否填入正确。", MsgBoxStyle.Critical, "出现错误")
+            Return False
+        End If
+        Return True
+    End Function
+
     Private Function GetPicturesURL(ByVal HTMLCode As String) As String()
         Dim iStart, iEnd As Integer
         iStart = HTMLCode.IndexOf("var images_arr = new Array();") + 33
@@ -149,10 +161,7 @@ Public Class DownXunlei
     Private Sub DownloadByBook(ByVal url As Object)
         Tip("正在取得网页源代码")
         Dim CurrentUrlCode As String = Network.GetCode(url, HTMLEncode)
-        If CurrentUrlCode.Length = 0 Then
-            MsgBox("未能取得网页源代码！请检查您的网页地址是否填入正确。", MsgBoxStyle.Critical, "出现错误")
-            Exit Sub
-        End If
+        If Not PageFetched(CurrentUrlCode) Then Exit Sub
         Dim Title As String = ToFolderName(GetTitle(CurrentUrlCode))
         Dim Chapters() As String = GetChaptersURL(CurrentUrlCode)
         If Chapters Is Nothing Then Exit Sub
@@ -165,10 +174,7 @@ Public Class DownXunlei
         ' Even entries are chapter URLs; odd entries are the link texts, which are skipped.
         For index As Integer = 0 To Chapters.Length - 1 Step 2
             Dim ChapterUrlCode As String = Network.GetCode(Chapters(index), HTMLEncode)
-            If ChapterUrlCode.Length = 0 Then
-                MsgBox("未能取得网页源代码！请检查您的网页地址是否填入正确。", MsgBoxStyle.Critical, "出现错误")
-                Exit Sub
-            End If
+            If Not PageFetched(ChapterUrlCode) Then Exit Sub
             ChapterTitle = ToFolderName(GetTitles(GetTitle(ChapterUrlCode))(1))
             My.Application.DoEvents()
             Dim Pictures() As String = GetPicturesURL(ChapterUrlCode)
@@ -193,10 +199,7 @@ Public Class DownXunlei
     Private Sub DownloadByChapter(ByVal url As Object)
         Tip("正在取得网页源代码")
         Dim CurrentUrlCode As String = Network.GetCode(url, HTMLEncode)
-        If CurrentUrlCode.Length = 0 Then
-            MsgBox("未能取得网页源代码！请检查您的网页地址是否填入正确。", MsgBoxStyle.Critical, "出现错误")
-            Exit Sub
-        End If
+        If Not PageFetched(CurrentUrlCode) Then Exit Sub
         Dim Titles() As String = GetTitles(GetTitle(CurrentUrlCode))
         Titles(0) = ToFolderName(Titles(0))
         Titles(1) = ToFolderName(Titles(1))

@@ -209,9 +209,7 @@ Public Class FormMainTests
     <Fact>
     Public Sub CancelStopsARunningDownload()
         '一个接受连接却从不回答的代理，使下载停在取得网页源代码处
-        Dim silent As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        silent.Start()
-        TestSite.UseProxy(CType(silent.LocalEndpoint, Net.IPEndPoint).Port)
+        Dim silent As Net.Sockets.TcpListener = TestSite.UseSilentProxy()
         Dim folder As String = StartDownload(DownXunlei.BookAddress & "1001.html", False)
         WaitUntil(Function() form.lblStatus.Text = "正在取得网页源代码")
         Dim worker As Threading.Thread = PrivateField(PrivateField(form, "down"), "t")
@@ -251,9 +249,7 @@ Public Class FormMainTests
             IO.File.Delete(notice)
             Assert.Equal("查询更新时出现错误,请检查您的网络设置→", CheckForUpdate())
             '检查尚未结束时按下按钮：请用户稍候，不另起检查
-            Dim silent As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-            silent.Start()
-            TestSite.UseProxy(CType(silent.LocalEndpoint, Net.IPEndPoint).Port)
+            Dim silent As Net.Sockets.TcpListener = TestSite.UseSilentProxy()
             form.bgwCheckUpdate.RunWorkerAsync()
             WhenDialogOpens("软件更新")
             form.tsbCheckUpdate.PerformClick()

@@ -31,6 +31,16 @@ Friend Module TestSite
         WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", proxyPort)
     End Sub
 
+    ''' <summary>
+    ''' Sends every web request to a proxy that takes the connection and never answers, so each
+    ''' request waits until the returned listener is stopped.
+    ''' </summary>
+    Friend Function UseSilentProxy() As Sockets.TcpListener
+        UseSilentProxy = New Sockets.TcpListener(IPAddress.Loopback, 0)
+        UseSilentProxy.Start()
+        UseProxy(CType(UseSilentProxy.LocalEndpoint, IPEndPoint).Port)
+    End Function
+
     Private Function FreePort() As Integer
         Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
         probe.Start()
