@@ -111,7 +111,7 @@ Public Class FormMain
             updateState = -1
             Exit Sub
         End If
-        If AppSettings.newVersion > 81216L Then
+        If AppSettings.newVersion > AppSettings.currentVersion Then
             updateState = 1
         Else
             updateState = 0
@@ -135,7 +135,7 @@ Public Class FormMain
         ElseIf updateState = 1 Then
             Dim UpdatePath As String
             Dim foldbrUpdate As FolderBrowserDialog
-            If MsgBox("当前版本为:" & CLng(81216).ToString() & vbCrLf & "有新版本" & AppSettings.newVersion.ToString & "可供升级，是否升级？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "发现新版本") = MsgBoxResult.Yes Then
+            If MsgBox("当前版本为:" & AppSettings.currentVersion.ToString() & vbCrLf & "有新版本" & AppSettings.newVersion.ToString & "可供升级，是否升级？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "发现新版本") = MsgBoxResult.Yes Then
                 UpdatePath = "C:\"
                 foldbrUpdate = New FolderBrowserDialog
                 foldbrUpdate.Description = "请选择要下载到的文件夹"
