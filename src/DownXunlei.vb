@@ -4,7 +4,7 @@ Imports System.Text
 
 
 Public Class DownXunlei
-    Public HTMLEncode As Encoding = System.Text.UTF8Encoding.UTF8
+    Public HTMLEncode As Encoding = Encoding.UTF8
     Private m_MyForm As Form
     Private m_ReportProgressNumberDelegate As [Delegate]
     Private m_ReportProgressTextDelegate As [Delegate]
