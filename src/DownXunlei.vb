@@ -101,8 +101,7 @@ Public Class DownXunlei
         Return PictureURL
     End Function
 
-    Private Function GetChaptersURL(ByVal ThisUrlCode As String) As String()
-        Dim UrlCode As String = String.Copy(ThisUrlCode)
+    Private Function GetChaptersURL(ByVal UrlCode As String) As String()
         Dim ListStart As Integer = UrlCode.IndexOf("<ul class=""cartoon_txt_list clearfix"">") + 39
         Dim ListEnd As Integer = UrlCode.IndexOf(ControlChars.Tab & ControlChars.Tab & ControlChars.Tab & ControlChars.Tab & ControlChars.Tab & "</ul>")
         If ListStart = 38 Or ListEnd = -1 Then
