@@ -288,7 +288,7 @@ Public Class FormMain
         End If
     End Sub
 
-    Private Sub noti_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TrayIcon.MouseDoubleClick
+    Private Sub TrayIcon_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TrayIcon.MouseDoubleClick
         Me.Show()
         Me.WindowState = FormWindowState.Normal
     End Sub
